@@ -115,17 +115,16 @@ int WritePrivateProfileString(const char *section, const char *key, const char *
         fwrite(text, 1, line - text, f);
         fprintf(f, "%s=%s", key, value);
         fputs(line_end, f);
-    } else if (section_end) {
-        fwrite(text, 1, section_end - text, f);
-        if (section_end > text && section_end[-1] != '\n')
-            fputs("\r\n", f);
-        fprintf(f, "%s=%s\r\n", key, value);
-        fputs(section_end, f);
     } else {
-        fputs(text, f);
-        if (*text && text[strlen(text) - 1] != '\n')
+        /* A new key goes at the end of its section, a new section at the end of the file. */
+        char *at = section_end ? section_end : text + strlen(text);
+        fwrite(text, 1, at - text, f);
+        if (at > text && at[-1] != '\n')
             fputs("\r\n", f);
-        fprintf(f, "[%s]\r\n%s=%s\r\n", section, key, value);
+        if (!section_end)
+            fprintf(f, "[%s]\r\n", section);
+        fprintf(f, "%s=%s\r\n", key, value);
+        fputs(at, f);
     }
     fclose(f);
     free(text);
