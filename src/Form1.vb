@@ -184,10 +184,10 @@ Partial Public Class Form1
         ' outputs already written.
         Try
             filename = OutputFolderTextBox.Text & "\Output.mdh"
-            Dim fs As New FileStream(filename, FileMode.Create, FileAccess.Write)
-            '書き込む
-            fs.Write(ducreadbuf, 0, ducreadbuf.Length)
-            fs.Close()
+            Using fs As New FileStream(filename, FileMode.Create, FileAccess.Write)
+                '書き込む
+                fs.Write(ducreadbuf, 0, ducreadbuf.Length)
+            End Using
         Catch
             MsgBox("「Output.mdh」の書き込み中に例外が発生しました。" & vbCr & "処理を中止します。" & vbCr & vbCr & "エラー番号:" & Err.Number & vbCr & "エラー内容:" & Err.Description _
             , MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "エラー")
@@ -196,10 +196,10 @@ Partial Public Class Form1
 
         Try
             filename = OutputFolderTextBox.Text & "\Output.sav"
-            Dim fs As New FileStream(filename, FileMode.Create, FileAccess.Write)
-            '書き込む
-            fs.Write(exbuf, 0, exbuf.Length)
-            fs.Close()
+            Using fs As New FileStream(filename, FileMode.Create, FileAccess.Write)
+                '書き込む
+                fs.Write(exbuf, 0, exbuf.Length)
+            End Using
         Catch
             MsgBox("「Output.sav」の書き込み中に例外が発生しました。" & vbCr & "処理を中止します。" & vbCr & vbCr & "エラー番号:" & Err.Number & vbCr & "エラー内容:" & Err.Description _
             , MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "エラー")
@@ -393,12 +393,12 @@ Partial Public Class Form1
             filename = DucSaveTextBox.Text
             ' FileMode.Create truncates an existing target, so a shorter result leaves no old
             ' bytes behind.
-            Dim fs As New FileStream(filename, FileMode.Create, FileAccess.Write)
-            '書き込む
-            fs.Write(ducreadbuf, 0, ducreadbuf.Length)
-            ' Header before save data, the same order the split took them out in.
-            fs.Write(exbuf, 0, exbuf.Length)
-            fs.Close()
+            Using fs As New FileStream(filename, FileMode.Create, FileAccess.Write)
+                '書き込む
+                fs.Write(ducreadbuf, 0, ducreadbuf.Length)
+                ' Header before save data, the same order the split took them out in.
+                fs.Write(exbuf, 0, exbuf.Length)
+            End Using
         Catch
             MsgBox("「" & System.IO.Path.GetFileName(DucSaveTextBox.Text) & "」の書き込み中に例外が発生しました。" & vbCr & "処理を中止します。" & vbCr & vbCr & "エラー番号:" & Err.Number & vbCr & "エラー内容:" & Err.Description _
             , MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, "エラー")
