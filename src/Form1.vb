@@ -154,26 +154,20 @@ Partial Public Class Form1
         End If
 
         Dim filename As String
-        ' Held as Object, so the Write calls below bind at run time and depend on these holding
-        ' Byte arrays.
-        Dim ducreadbuf As Object
-        Dim exbuf As Object
+        Dim headerbuf() As Byte
+        Dim savebuf() As Byte
         Try
             filename = DucOpenTextBox.Text
             Dim fs As New FileStream(filename, FileMode.Open, FileAccess.Read)
-            Dim readbuf() As Byte
             ' VB bounds are inclusive, so 499 makes the 500-byte header buffer.
-            ReDim readbuf(499)
+            ReDim headerbuf(499)
             '読み込む
-            fs.Read(readbuf, 0, 500)
-            ducreadbuf = readbuf
-            Dim exreadbuf() As Byte
+            fs.Read(headerbuf, 0, 500)
             ' Upper bound Length-501 gives exactly Length-500 elements, everything after the
             ' header; a 1000-byte file yields 500 save bytes. The more-than-500-byte check above
             ' keeps this at one element or more.
-            ReDim exreadbuf(CInt(((fs.Length - 1) - 500)))
-            fs.Read(exreadbuf, 0, exreadbuf.Length)
-            exbuf = exreadbuf
+            ReDim savebuf(CInt(fs.Length - 1 - 500))
+            fs.Read(savebuf, 0, savebuf.Length)
             fs.Close()
         Catch
             MsgBox("「" & System.IO.Path.GetFileName(DucOpenTextBox.Text) & "」の読み込み中に例外が発生しました。" & vbCr & "処理を中止します。" & vbCr & vbCr & "エラー番号:" & Err.Number & vbCr & "エラー内容:" & Err.Description _
@@ -186,7 +180,7 @@ Partial Public Class Form1
             filename = OutputFolderTextBox.Text & "\Output.mdh"
             Using fs As New FileStream(filename, FileMode.Create, FileAccess.Write)
                 '書き込む
-                fs.Write(ducreadbuf, 0, ducreadbuf.Length)
+                fs.Write(headerbuf, 0, headerbuf.Length)
             End Using
         Catch
             MsgBox("「Output.mdh」の書き込み中に例外が発生しました。" & vbCr & "処理を中止します。" & vbCr & vbCr & "エラー番号:" & Err.Number & vbCr & "エラー内容:" & Err.Description _
@@ -198,7 +192,7 @@ Partial Public Class Form1
             filename = OutputFolderTextBox.Text & "\Output.sav"
             Using fs As New FileStream(filename, FileMode.Create, FileAccess.Write)
                 '書き込む
-                fs.Write(exbuf, 0, exbuf.Length)
+                fs.Write(savebuf, 0, savebuf.Length)
             End Using
         Catch
             MsgBox("「Output.sav」の書き込み中に例外が発生しました。" & vbCr & "処理を中止します。" & vbCr & vbCr & "エラー番号:" & Err.Number & vbCr & "エラー内容:" & Err.Description _
@@ -355,18 +349,16 @@ Partial Public Class Form1
         Else
         End If
         Dim filename As String
-        Dim ducreadbuf As Object
-        Dim exbuf As Object
+        Dim headerbuf() As Byte
+        Dim savebuf() As Byte
         Try
             filename = MdhOpenTextBox.Text
             Dim fs As New FileStream(filename, FileMode.Open, FileAccess.Read)
-            Dim readbuf() As Byte
             ' Length-1 as upper bound reads the whole file whatever its size; an empty file gives
             ' an empty array.
-            ReDim readbuf(CInt((fs.Length - 1)))
+            ReDim headerbuf(CInt(fs.Length - 1))
             '読み込む
-            fs.Read(readbuf, 0, readbuf.Length)
-            ducreadbuf = readbuf
+            fs.Read(headerbuf, 0, headerbuf.Length)
             fs.Close()
         Catch
             MsgBox("「" & System.IO.Path.GetFileName(MdhOpenTextBox.Text) & "」の読み込み中に例外が発生しました。" & vbCr & "処理を中止します。" & vbCr & vbCr & "エラー番号:" & Err.Number & vbCr & "エラー内容:" & Err.Description _
@@ -377,11 +369,9 @@ Partial Public Class Form1
         Try
             filename = SavOpenTextBox.Text
             Dim fs As New FileStream(filename, FileMode.Open, FileAccess.Read)
-            Dim readbuf() As Byte
-            ReDim readbuf(CInt((fs.Length - 1)))
+            ReDim savebuf(CInt(fs.Length - 1))
             '読み込む
-            fs.Read(readbuf, 0, readbuf.Length)
-            exbuf = readbuf
+            fs.Read(savebuf, 0, savebuf.Length)
             fs.Close()
         Catch
             MsgBox("「" & System.IO.Path.GetFileName(SavOpenTextBox.Text) & "」の読み込み中に例外が発生しました。" & vbCr & "処理を中止します。" & vbCr & vbCr & "エラー番号:" & Err.Number & vbCr & "エラー内容:" & Err.Description _
@@ -395,9 +385,9 @@ Partial Public Class Form1
             ' bytes behind.
             Using fs As New FileStream(filename, FileMode.Create, FileAccess.Write)
                 '書き込む
-                fs.Write(ducreadbuf, 0, ducreadbuf.Length)
+                fs.Write(headerbuf, 0, headerbuf.Length)
                 ' Header before save data, the same order the split took them out in.
-                fs.Write(exbuf, 0, exbuf.Length)
+                fs.Write(savebuf, 0, savebuf.Length)
             End Using
         Catch
             MsgBox("「" & System.IO.Path.GetFileName(DucSaveTextBox.Text) & "」の書き込み中に例外が発生しました。" & vbCr & "処理を中止します。" & vbCr & vbCr & "エラー番号:" & Err.Number & vbCr & "エラー内容:" & Err.Description _
