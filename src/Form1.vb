@@ -147,7 +147,7 @@ Partial Public Class Form1
         End If
         ' filexist becomes "1" once any existing output is listed; it stays Nothing otherwise,
         ' which converts to 0, so no prompt appears.
-        If CDbl(filexist) = 1 Then
+        If filexist = 1 Then
             If MsgBox("分割先フォルダに下記ファイルが既に存在しています。" & vbCr & oldfile & vbCr & "上書きしますか？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "確認") = MsgBoxResult.No Then
                 Exit Sub
             End If
@@ -201,7 +201,7 @@ Partial Public Class Form1
         End Try
         If MakeBatMode = 1 Then
             Try
-                Dim filename2 As Object
+                Dim filename2 As String
                 Dim writebuf As String
                 filename2 = OutputFolderTextBox.Text & "\Output.bat"
                 ' COPY /B joins the files byte for byte, header first, which rebuilds the original
