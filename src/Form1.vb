@@ -69,8 +69,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub OutputButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OutputButton.Click
-        If File.Exists(DucOpenTextBox.Text) Then
-        Else
+        If Not File.Exists(DucOpenTextBox.Text) Then
             MsgBox("分割元*.ducファイルが存在しません。", MsgBoxStyle.Exclamation, "エラー")
             Exit Sub
         End If
@@ -87,16 +86,14 @@ Partial Public Class Form1
             ' value for later runs.
             OutputFolderTextBox.Text = Path.GetDirectoryName(DucOpenTextBox.Text)
         End If
-        If Directory.Exists(OutputFolderTextBox.Text) Then
-        Else
+        If Not Directory.Exists(OutputFolderTextBox.Text) Then
             MsgBox("分割先フォルダが存在しません。", MsgBoxStyle.Exclamation, "エラー")
             Exit Sub
         End If
 
         ' A wrong extension only warns; the split itself does not look at the name.
         If Path.GetExtension(DucOpenTextBox.Text) <> ".duc" Then
-            If MsgBox("分割元*.ducファイル「" & System.IO.Path.GetFileName(DucOpenTextBox.Text) & "」は*.ducファイルではありません。" & vbCr & vbCr & "続行しますか？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "確認") = MsgBoxResult.Yes Then
-            Else
+            If MsgBox("分割元*.ducファイル「" & System.IO.Path.GetFileName(DucOpenTextBox.Text) & "」は*.ducファイルではありません。" & vbCr & vbCr & "続行しますか？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "確認") <> MsgBoxResult.Yes Then
                 Exit Sub
             End If
         End If
@@ -116,7 +113,6 @@ Partial Public Class Form1
                 oldfile = oldfile & "「Output.mdh」" & vbCr
                 filexist = 1
             End If
-        Else
         End If
         If File.Exists(OutputFolderTextBox.Text & "\Output.sav") Then
             attr = File.GetAttributes(OutputFolderTextBox.Text & "\Output.sav")
@@ -128,7 +124,6 @@ Partial Public Class Form1
                 oldfile = oldfile & "「Output.sav」" & vbCr
                 filexist = 1
             End If
-        Else
         End If
         ' Output.bat is only checked when it will be written.
         If MakeBatMode = 1 Then
@@ -142,7 +137,6 @@ Partial Public Class Form1
                     oldfile = oldfile & "「Output.bat」" & vbCr
                     filexist = 1
                 End If
-            Else
             End If
         End If
         ' filexist becomes "1" once any existing output is listed; it stays Nothing otherwise,
@@ -246,8 +240,7 @@ Partial Public Class Form1
         ' Starting folder comes from the .sav path if set, else from the .mdh path, else the
         ' dialog's default.
         If SavOpenTextBox.Text = "" Then
-            If MdhOpenTextBox.Text = "" Then
-            Else
+            If MdhOpenTextBox.Text <> "" Then
                 ofd.InitialDirectory = Path.GetDirectoryName(MdhOpenTextBox.Text)
             End If
         Else
@@ -268,8 +261,7 @@ Partial Public Class Form1
         Dim sfd As SaveFileDialog = New SaveFileDialog()
         sfd.Title = "名前を付けて保存"
         If SavOpenTextBox.Text = "" Then
-            If MdhOpenTextBox.Text = "" Then
-            Else
+            If MdhOpenTextBox.Text <> "" Then
                 sfd.InitialDirectory = Path.GetDirectoryName(MdhOpenTextBox.Text)
             End If
         Else
@@ -291,25 +283,21 @@ Partial Public Class Form1
 
     Private Sub Output2Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Output2Button.Click
         Dim attr As System.IO.FileAttributes
-        If File.Exists(MdhOpenTextBox.Text) Then
-        Else
+        If Not File.Exists(MdhOpenTextBox.Text) Then
             MsgBox("*.mdhファイルが存在しません。", MsgBoxStyle.Exclamation, "エラー")
             Exit Sub
         End If
-        If File.Exists(SavOpenTextBox.Text) Then
-        Else
+        If Not File.Exists(SavOpenTextBox.Text) Then
             MsgBox("*.savファイルが存在しません。", MsgBoxStyle.Exclamation, "エラー")
             Exit Sub
         End If
         If Path.GetExtension(MdhOpenTextBox.Text) <> ".mdh" Then
-            If MsgBox("結合元*.mdhファイル「" & System.IO.Path.GetFileName(MdhOpenTextBox.Text) & "」は*.mdhファイルではありません。" & vbCr & vbCr & "続行しますか？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "確認") = MsgBoxResult.Yes Then
-            Else
+            If MsgBox("結合元*.mdhファイル「" & System.IO.Path.GetFileName(MdhOpenTextBox.Text) & "」は*.mdhファイルではありません。" & vbCr & vbCr & "続行しますか？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "確認") <> MsgBoxResult.Yes Then
                 Exit Sub
             End If
         End If
         If Path.GetExtension(SavOpenTextBox.Text) <> ".sav" Then
-            If MsgBox("結合元*.savファイル「" & System.IO.Path.GetFileName(SavOpenTextBox.Text) & "」は*.savファイルではありません。" & vbCr & vbCr & "続行しますか？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "確認") = MsgBoxResult.Yes Then
-            Else
+            If MsgBox("結合元*.savファイル「" & System.IO.Path.GetFileName(SavOpenTextBox.Text) & "」は*.savファイルではありません。" & vbCr & vbCr & "続行しますか？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "確認") <> MsgBoxResult.Yes Then
                 Exit Sub
             End If
         End If
@@ -318,8 +306,7 @@ Partial Public Class Form1
         ' A header that isn't 500 bytes is only warned about; if the user goes on, it is written
         ' whole, so the joined file's data no longer starts at byte 500.
         If mdhsize <> 500 Then
-            If MsgBox("結合元*.mdhファイル「" & System.IO.Path.GetFileName(MdhOpenTextBox.Text) & "」のファイルサイズが不正です。" & vbCr & vbCr & "続行しますか？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "確認") = MsgBoxResult.Yes Then
-            Else
+            If MsgBox("結合元*.mdhファイル「" & System.IO.Path.GetFileName(MdhOpenTextBox.Text) & "」のファイルサイズが不正です。" & vbCr & vbCr & "続行しますか？", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "確認") <> MsgBoxResult.Yes Then
                 Exit Sub
             End If
         End If
@@ -327,8 +314,7 @@ Partial Public Class Form1
         If DucSaveTextBox.Text = "" Then
             DucSaveTextBox.Text = Path.GetDirectoryName(MdhOpenTextBox.Text) & "\Output.duc"
         Else
-            If Directory.Exists(Path.GetDirectoryName(DucSaveTextBox.Text)) Then
-            Else
+            If Not Directory.Exists(Path.GetDirectoryName(DucSaveTextBox.Text)) Then
                 MsgBox("結合先フォルダが存在しません。", MsgBoxStyle.Exclamation, "エラー")
                 Exit Sub
             End If
@@ -346,7 +332,6 @@ Partial Public Class Form1
                     Exit Sub
                 End If
             End If
-        Else
         End If
         Dim filename As String
         Dim headerbuf() As Byte
