@@ -486,9 +486,6 @@ Partial Public Class Form1
     ''' Settings live in duc2sav.ini beside the executable and are read once at load.
     ''' </summary>
     Private Sub LoadINI()
-        Dim lpReturnedString As New StringBuilder
-        lpReturnedString.Capacity = &H400
-
         ' GetPrivateProfileInt returns the default 0 when the file or key is missing. A stored
         ' value outside 0 to 255 makes CByte throw.
         TopMostMode = CByte(GetPrivateProfileInt("Setting", "TopMostMode", 0, Application.StartupPath & "\duc2sav.ini"))
